@@ -1,20 +1,4 @@
-' Forms built on two threads at once crash Mono's font look-up.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class ConfigControlTests
-
-    ''' <summary>
-    ''' Shows the control on a form, over the stand-in's two lines.
-    ''' </summary>
-    Friend Shared Function Shown(ByVal ctl As Control) As Form
-        AxetLine.Lines.Clear()
-        AxetLine.Lines.AddRange({"Leitung 1", "Leitung 2"})
-        Dim f As New Form
-        f.Controls.Add(ctl)
-        f.Show()
-        Application.DoEvents()
-        Return f
-    End Function
 
     <Fact>
     Public Sub ListsTheLinesAndRaisesTheChosenIndex()
