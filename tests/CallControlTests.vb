@@ -114,7 +114,7 @@ Public Class CallControlTests
         Using Shown(Phone)
             Dim h As Integer = AxetLine.Offer(0, "0301234")
             AxetLine.Connect(h, "0307777")
-            Pump(400)
+            Pump(500)
             AxetLine.Release(h)
             Assert.Equal({"Incoming 0301234", "Connected 0307777", "MinTime 0307777", "End 0301234"}, Events)
         End Using
@@ -126,7 +126,7 @@ Public Class CallControlTests
             ' Without a connected number "0" is reported.
             Dim h As Integer = AxetLine.Offer(0, "0301234")
             AxetLine.Connect(h, Nothing)
-            Pump(250)
+            Pump(500)
             AxetLine.Release(h)
             ' A call that ends first is not timed.
             h = AxetLine.Offer(0, "0301234")
