@@ -56,9 +56,10 @@ Public Class ctiCallControl
     ''' <summary>
     ''' Three-character input is dialled as typed. Anything else gets the outside-line prefix first.
     ''' Then every character except digits and "+" is stripped, so with the prefix "0", "030 12345"
-    ''' becomes "003012345".
+    ''' becomes "003012345". Input without a digit or "+" gives an empty number.
     ''' </summary>
     Private Function CleanNumber(ByVal sNumber As String) As String
+        If Regex.Replace(sNumber, sPattern, [String].Empty) = "" Then Return [String].Empty
         If sNumber.Length = 3 Then
             Return Regex.Replace(sNumber, sPattern, [String].Empty)
         Else
@@ -116,7 +117,7 @@ Public Class ctiCallControl
     End Sub
 
     ''' <summary>
-    ''' The button's Tag is the dial state: "CALL" dials, "HANGUP" ends the current call, and
+    ''' The button's Tag is the dial state: "CALL" dials, "HANGUP" ends the call dialled here, and
     ''' "ERROR" means the line failed to open. Every path that clicks the button depends on these
     ''' exact strings.
     ''' </summary>
@@ -145,6 +146,7 @@ Public Class ctiCallControl
                 End If
             Case "HANGUP"
 
+                AxetLine1.CallHandle = _OutCallHandle
                 AxetLine1.CallMonitorSilenceActive = False
                 If AxetLine1.CallHangup = True Then
                     Me.pbDialHangUp.Image = My.Resources.PhoneGreen32
@@ -199,7 +201,9 @@ Public Class ctiCallControl
 
         If ((e.State And DrawItemState.Selected) = DrawItemState.Selected) Then
             '--- Draw background for selected item.
-            e.Graphics.FillRectangle(New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(157, 235, 124)), e.Bounds)
+            Using _selectedBrush As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(157, 235, 124))
+                e.Graphics.FillRectangle(_selectedBrush, e.Bounds)
+            End Using
         End If
 
         Using _brush As New System.Drawing.SolidBrush(Drawing.Color.Black)
@@ -282,6 +286,7 @@ Public Class ctiCallControl
     ''' </summary>
     Private Sub CallTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CallTimer.Tick
         CallTimer.Stop()
+        AxetLine1.CallHandle = _connectedHandle
         If Not IsNothing(AxetLine1.CallConnectedIDNumber) Then
             RaiseEvent MinTimeExceeded(AxetLine1.CallConnectedIDNumber)
         Else
@@ -297,12 +302,11 @@ Public Class ctiCallControl
     Public Event OnCallEnd(ByVal PhoneNumber As String)
 
     ''' <summary>
-    ''' The previously selected handle is saved before switching to the offered call. OnConnectedID
-    ''' compares the two to decide whether to raise OnCallConnected and start the timer.
+    ''' The offered handle is saved. OnConnectedID raises OnCallConnected and starts the timer only
+    ''' when that call is connected, and keeps its handle for OnCallEnd and the timer.
     ''' </summary>
     Private Sub AxetLine1_OnOffering(ByVal sender As Object, ByVal e As AxetTT37.IetLineEvents_OnOfferingEvent) Handles AxetLine1.OnOffering
 
-        _connectedHandle = AxetLine1.CallHandle
         _offeringHandle = e.callHandle
 
         ' Setting CallHandle picks the call that the following property reads, such as the caller
@@ -332,8 +336,9 @@ Public Class ctiCallControl
 
     End Sub
     Private Sub AxetLine1_OnConnectedID(ByVal Sender As System.Object, ByVal e As AxetTT37.IetLineEvents_OnConnectedIDEvent) Handles AxetLine1.OnConnectedID
-        If _connectedHandle = _offeringHandle Then
+        If e.callHandle = _offeringHandle Then
 
+            _connectedHandle = e.callHandle
             AxetLine1.CallHandle = e.callHandle
             RaiseEvent OnCallConnected(AxetLine1.CallConnectedIDNumber)
             CallTimer.Interval = _TimerInterval

@@ -43,9 +43,9 @@ Public Class ctiConfigControl
         Set(ByVal val As Integer)
             AxetLine1.DeviceID = val
             ' Setting SelectedIndex raises SelectedIndexChanged, which sets DeviceID again and
-            ' raises one of the two events. A value at or beyond the item count throws
-            ' ArgumentOutOfRangeException, as it does before Load fills the list.
-            cbLines.SelectedIndex = val
+            ' raises one of the two events. A value at or beyond the item count, as every value
+            ' before Load fills the list, only sets DeviceID.
+            If val < cbLines.Items.Count Then cbLines.SelectedIndex = val
         End Set
     End Property
 
@@ -54,7 +54,7 @@ Public Class ctiConfigControl
         Try
             InitializeComponent()
         Catch ex As Exception
-
+            Throw
         End Try
         ' Add any initialization after the InitializeComponent() call.
     End Sub

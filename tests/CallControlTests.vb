@@ -61,6 +61,7 @@ Public Class CallControlTests
     Public Sub DialRules()
         Using Shown(Phone)
             Phone.CallNumber("abc")
+            Phone.CallNumber("")
             Assert.Null(Phone.AxetLine1.CallPhoneNumber)
             ' Another call is up: the line refuses, and the control hangs up.
             AxetLine.Offer(0, "0301234")
@@ -83,6 +84,12 @@ Public Class CallControlTests
             Assert.Equal("CALL", Button)
             Assert.Empty(Events)
             Assert.Empty(Phone.lbStatus.Items)
+            ' The button hangs up the own call, not one that came in meanwhile.
+            Phone.CallNumber("123")
+            Dim incoming As Integer = AxetLine.Offer(0, "0301234")
+            Fire(Phone.pbDialHangUp, "OnClick", EventArgs.Empty)
+            AxetLine.Release(incoming)
+            Assert.Equal({"Incoming 0301234", "End 0301234"}, Events)
         End Using
     End Sub
 
@@ -114,9 +121,12 @@ Public Class CallControlTests
         Using Shown(Phone)
             Dim h As Integer = AxetLine.Offer(0, "0301234")
             AxetLine.Connect(h, "0307777")
+            ' A call waiting meanwhile leaves the timed call's number.
+            Dim waiting As Integer = AxetLine.Offer(0, "0309999")
             Pump(500)
             AxetLine.Release(h)
-            Assert.Equal({"Incoming 0301234", "Connected 0307777", "MinTime 0307777", "End 0301234"}, Events)
+            AxetLine.Release(waiting)
+            Assert.Equal({"Incoming 0301234", "Connected 0307777", "Incoming 0309999", "MinTime 0307777", "End 0301234", "End 0309999"}, Events)
         End Using
     End Sub
 

@@ -2,7 +2,8 @@ Public Class ConfigControlTests
 
     <Fact>
     Public Sub ListsTheLinesAndRaisesTheChosenIndex()
-        Dim c As New ctiConfigControl, chosen As New List(Of Integer)
+        ' A saved device set before Load fills the list selects nothing.
+        Dim c As New ctiConfigControl With {.setCTIDeviceID = 1}, chosen As New List(Of Integer)
         AddHandler c.CTI_Config_Successfully, Sub(id) chosen.Add(id)
         Using Shown(c)
             Assert.Equal({"Leitung 1", "Leitung 2"}, c.cbLines.Items.Cast(Of String)())

@@ -255,10 +255,9 @@ Namespace AxetTT37
         End Sub
 
         ''' <summary>
-        ''' As the line control does, the call becomes the selected call before its event is raised.
+        ''' The selected call stays as it is: a handler sets CallHandle to the event's call to read it.
         ''' </summary>
         Private Sub Report(ByVal handle As Integer, ByVal eventName As String)
-            CallHandle = handle
             Select Case eventName
                 Case "Offering" : RaiseEvent OnOffering(Me, New IetLineEvents_OnOfferingEvent With {.callHandle = handle})
                 Case "Connected" : RaiseEvent OnConnected(Me, New IetLineEvents_OnConnectedEvent With {.callHandle = handle})
